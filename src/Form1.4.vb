@@ -344,7 +344,8 @@ Partial Public Class Form1
         'メールを送信する
         Try
             sc.Host = TextBox20.Text
-            sc.ServicePoint.MaxIdleTime = 1
+            ' Mono's SmtpClient has no ServicePoint: it throws NotImplementedException there.
+            If Type.GetType("Mono.Runtime") Is Nothing Then sc.ServicePoint.MaxIdleTime = 1
             If Me.RadioButton3.Checked = True Then
                 Dim auth As New System.Net.NetworkCredential(TextBox22.Text, TextBox21.Text)
                 sc.Port = 587

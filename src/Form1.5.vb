@@ -73,7 +73,7 @@ Partial Public Class Form1
 
 
             Dim sub_prefix() As String
-            ' The list is taken from ListView1 again for every file, so each file uses the rows
+            ' The list is taken from ListView1 again for every file, so each file uses the checked rows
             ' shown at that moment. If the list is empty this returns Nothing and delete_line
             ' keeps every line.
             sub_prefix = delete_ip_host()
@@ -586,9 +586,15 @@ Partial Public Class Form1
         rows = ListView1.Items.Count
         If rows <= 0 Then Return Nothing
         ReDim ip(rows - 1)
+        Dim cnt As Integer = 0
         For i As Integer = 0 To rows - 1
-            ip(i) = ListView1.Items.Item(i).SubItems(0).Text
+            ' Only checked rows filter.
+            If ListView1.Items.Item(i).Checked Then
+                ip(cnt) = ListView1.Items.Item(i).SubItems(0).Text
+                cnt += 1
+            End If
         Next
+        ReDim Preserve ip(cnt - 1)
         Return ip
 
     End Function
@@ -828,6 +834,7 @@ Partial Public Class Form1
         ' The list is emptied before reading, so an import replaces the rows rather than adding to
         ' them.
         ListView1.Items.Clear()
+        DeleteIpList.Clear()
 
         ' Read with code page 932, the same one Button24 uses when writing.
         Dim sr As System.IO.StreamReader = New System.IO.StreamReader(read_file, System.Text.Encoding.GetEncoding(932))
@@ -850,6 +857,13 @@ Partial Public Class Form1
             listitem.Checked = use_flag
             listitem.SubItems.Add(row_datas(2))
             ListView1.Items.Add(listitem)
+
+            Dim del_ip As New DeleteStruct
+            del_ip.use_flag = use_flag
+            del_ip.ip_address = row_datas(1)
+            del_ip.comment = row_datas(2)
+            del_ip.load_flag = False
+            DeleteIpList.Add(del_ip)
 
         Loop
         sr.Close()

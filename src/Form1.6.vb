@@ -64,7 +64,7 @@ Partial Public Class Form1
         company_temp.title = ""
         company_temp.log_type = LOG_SEL.AUTO
         company_temp.save_folder = ""
-        company_temp.connect_protocol = PROTOCOL.FTP
+        company_temp.connect_protocol = ENUM_CONNECT_PROTOCOL.ftp
         company_temp.header_flag = False
         company_temp.header_name = ""
         company_temp.ftp_host = ""

@@ -13,6 +13,10 @@ Module Module1
         smb = 2
     End Enum
 
+    Public Enum LOG_SEL
+        AUTO = 0
+    End Enum
+
     ''' <summary>
     ''' Fields stay in this order with sequential layout because WNetAddConnection2 reads the
     ''' structure by position, so reordering or adding members breaks the call.
