@@ -151,7 +151,7 @@ Partial Class FrmEditAccount
         Me.TabControl1.Controls.Add(Me.TabPage2)
         Me.TabControl1.Location = New System.Drawing.Point(12, 176)
         Me.TabControl1.Name = "TabControl1"
-        Me.TabControl1.Size = New System.Drawing.Size(396, 150)
+        Me.TabControl1.Size = New System.Drawing.Size(396, 176)
         Me.TabControl1.TabIndex = 12
         '
         'TabPage1
@@ -300,7 +300,7 @@ Partial Class FrmEditAccount
         '
         'Button1
         '
-        Me.Button1.Location = New System.Drawing.Point(252, 336)
+        Me.Button1.Location = New System.Drawing.Point(252, 362)
         Me.Button1.Name = "Button1"
         Me.Button1.Size = New System.Drawing.Size(75, 23)
         Me.Button1.TabIndex = 13
@@ -308,7 +308,7 @@ Partial Class FrmEditAccount
         '
         'Button2
         '
-        Me.Button2.Location = New System.Drawing.Point(333, 336)
+        Me.Button2.Location = New System.Drawing.Point(333, 362)
         Me.Button2.Name = "Button2"
         Me.Button2.Size = New System.Drawing.Size(75, 23)
         Me.Button2.TabIndex = 14
@@ -320,7 +320,7 @@ Partial Class FrmEditAccount
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 12.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
         Me.CancelButton = Me.Button2
-        Me.ClientSize = New System.Drawing.Size(420, 371)
+        Me.ClientSize = New System.Drawing.Size(420, 397)
         Me.Controls.Add(Me.CheckBox1)
         Me.Controls.Add(Me.Label1)
         Me.Controls.Add(Me.TextBox1)

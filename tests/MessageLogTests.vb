@@ -1,0 +1,25 @@
+Public Class MessageLogTests
+    <Fact>
+    Public Sub Fetch_lines_show_in_the_message_window_which_opens_again_after_closing()
+        Dim dir As String = NewFolder()
+        Dim frm As Form1 = StartMain(dir)
+        Try
+            WithDialogs(Sub() ClickOn(frm.Button28), FillAccount("nohost", save_folder:=dir))
+            frm.DateTimePicker16.Value = Now
+            CallPrivate(frm, "Timer1_Tick", frm.Timer1, EventArgs.Empty)
+            Dim log As String = frm.frm_message.get_message()
+            Assert.Contains("<<< nohostのログをダウンロードします >>>", log)
+            Assert.Contains("接続条件が設定されていません：ホスト名", log)
+
+            ClickOn(frm.メッセージを表示ToolStripMenuItem)
+            Assert.True(frm.frm_message.Visible)
+            frm.frm_message.Close()
+            Assert.False(frm.frm_message.Visible)
+            ClickOn(frm.メッセージを表示ToolStripMenuItem)
+            Assert.True(frm.frm_message.Visible)
+            Assert.Equal(log, frm.frm_message.TextBox1.Text)
+        Finally
+            Quit(frm)
+        End Try
+    End Sub
+End Class
