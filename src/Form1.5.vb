@@ -73,8 +73,8 @@ Partial Public Class Form1
 
 
             Dim sub_prefix() As String
-            ' The list is taken from ListView1 again for every file, so each file uses the checked rows
-            ' shown at that moment. If the list is empty this returns Nothing and delete_line
+            ' The checked rows are taken from ListView1 again for every file, so each file uses
+            ' the rows shown at that moment. If the list is empty this returns Nothing and delete_line
             ' keeps every line.
             sub_prefix = delete_ip_host()
 
