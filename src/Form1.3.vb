@@ -264,7 +264,7 @@ Partial Public Class Form1
 
             e.Cancel = True
             WindowState = FormWindowState.Minimized
-            after_minimize()
+            after_minimize(True)
             Return
 
         End If
@@ -317,8 +317,10 @@ Partial Public Class Form1
             TextBox25.AppendText("/")
         End If
 
+        ' Minimized once the form is shown: under Mono, hiding it from inside Show makes Show wait
+        ' forever for the recreated window.
         If CheckBox5.Checked Then
-            WindowState = FormWindowState.Minimized
+            BeginInvoke(New EventHandler(AddressOf 最小化ToolStripMenuItem_Click), Me, EventArgs.Empty)
         End If
 
         NotifyIcon1.Text = ApplicationName & " " & ApplicationVersion

@@ -296,12 +296,15 @@ Partial Public Class Form1
         frm_version.ShowDialog()
     End Sub
 
-    Private Sub after_minimize()
+    Private Sub after_minimize(Optional ByVal minimize As Boolean = False)
         ' When minimized, the form leaves the taskbar and is hidden, so only the tray icon stays.
-        ' Minimize is disabled while already minimized.
-        If Me.WindowState = FormWindowState.Minimized Then
-            Me.Visible = False
+        ' Minimize is disabled while already minimized. Callers that have just asked for Minimized
+        ' pass True: without a window manager (Mono on X) WindowState still reads Normal.
+        If minimize OrElse Me.WindowState = FormWindowState.Minimized Then
+            ' ShowInTaskbar recreates the window, and under Mono the new window is shown even if
+            ' the form was already hidden, so it is changed before hiding.
             Me.ShowInTaskbar = False
+            Me.Visible = False
             Me.Hide()
             最小化ToolStripMenuItem.Enabled = False
         Else
@@ -334,12 +337,14 @@ Partial Public Class Form1
 
 
     Private Sub Form1_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Resize
-        after_minimize()
+        ' A resize raised while ShowInTaskbar recreates the window is skipped: hiding from there
+        ' would be undone when the new window is shown.
+        If Not RecreatingHandle Then after_minimize()
     End Sub
 
     Private Sub 最小化ToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles 最小化ToolStripMenuItem.Click, ToolStripMenuItem3.Click
         Me.WindowState = FormWindowState.Minimized
-        after_minimize()
+        after_minimize(True)
     End Sub
 
     ''' <summary>
@@ -417,12 +422,24 @@ Partial Public Class Form1
         check_new_version()
     End Sub
 
+    ''' <summary>
+    ''' Hands url to the browser. Mono's shell execute does not pass a URL on to xdg-open, so
+    ''' outside Windows xdg-open is started with the URL. Callers swallow any error.
+    ''' </summary>
+    Private Sub open_url(ByVal url As String)
+        If Environment.OSVersion.Platform = PlatformID.Unix Then
+            System.Diagnostics.Process.Start("xdg-open", """" & url & """")
+        Else
+            System.Diagnostics.Process.Start(url)
+        End If
+    End Sub
+
     Private Sub LinkLabel4_LinkClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles LinkLabel4.LinkClicked
         Dim url As String
         url = LinkLabel4.Text
 
         Try
-            System.Diagnostics.Process.Start(url)
+            open_url(url)
         Catch ex As Exception
 
         End Try
@@ -433,7 +450,7 @@ Partial Public Class Form1
         url = LinkLabel5.Text
 
         Try
-            System.Diagnostics.Process.Start(url)
+            open_url(url)
         Catch ex As Exception
 
         End Try
@@ -983,7 +1000,7 @@ Partial Public Class Form1
         ' other links.
         If support_url = "" Then Exit Sub
         Try
-            System.Diagnostics.Process.Start(support_url)
+            open_url(support_url)
         Catch ex As Exception
 
         End Try
@@ -1002,7 +1019,7 @@ Partial Public Class Form1
         url = url + ApplicationVersionTxt
 
         Try
-            System.Diagnostics.Process.Start(url)
+            open_url(url)
         Catch ex As Exception
 
         End Try

@@ -2,20 +2,17 @@ Public Class FrmVersion
     Friend p_form As Form1
 
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
-        Me.Visible = False
         Me.p_form.バージョンToolStripMenuItem.Enabled = True
     End Sub
 
     ''' <summary>
-    ''' A user close only hides the form and re-enables the menu item, so the same instance can be
-    ''' shown again; other close reasons still close it.
+    ''' A user close re-enables the menu item. The form is only ever shown modally, and a modal form
+    ''' is hidden, not disposed, when it closes, so the same instance can be shown again. Hiding it
+    ''' instead of closing would leave the main window disabled under Mono.
     ''' </summary>
     Private Sub FrmVersion_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles MyBase.FormClosing
         If e.CloseReason = CloseReason.UserClosing Then
-            e.Cancel = True
-            Me.Visible = False
             Me.p_form.バージョンToolStripMenuItem.Enabled = True
-
         End If
     End Sub
 
