@@ -101,7 +101,7 @@ Module Harness
     End Function
 End Module
 
-''' <summary>Fills the account editor and confirms it, as a user does.</summary>
+''' <summary>Fills the account and IP/host editors and confirms them, as a user does.</summary>
 Module AccountEditor
     Public Function FillAccount(ByVal name As String, Optional ByVal protocol As Integer = 1, Optional ByVal host As String = "", Optional ByVal user As String = "", Optional ByVal pass As String = "", Optional ByVal folder As String = "", Optional ByVal save_folder As String = "", Optional ByVal log_type As Integer = 0, Optional ByVal unc_path As String = "") As Action(Of Form)
         Return Sub(f As Form)
@@ -115,6 +115,17 @@ Module AccountEditor
                    ed.TextBox7.Text = pass
                    ed.TextBox8.Text = folder
                    ed.TextBox9.Text = unc_path
+                   ClickOn(ed.Button1)
+               End Sub
+    End Function
+
+    ''' <summary>Fills the IP/host editor and confirms it.</summary>
+    Public Function EditIp(ByVal ip As String, ByVal comment As String, ByVal use As Boolean) As Action(Of Form)
+        Return Sub(f As Form)
+                   Dim ed As FrmEditIp = CType(f, FrmEditIp)
+                   ed.TextBox1.Text = ip
+                   ed.TextBox2.Text = comment
+                   ed.CheckBox1.Checked = use
                    ClickOn(ed.Button1)
                End Sub
     End Function

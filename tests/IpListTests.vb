@@ -1,16 +1,6 @@
 Imports System.IO.Compression
 
 Public Class IpListTests
-    Private Shared Function EditIp(ByVal ip As String, ByVal comment As String, ByVal use As Boolean) As Action(Of Form)
-        Return Sub(f As Form)
-                   Dim ed As FrmEditIp = CType(f, FrmEditIp)
-                   ed.TextBox1.Text = ip
-                   ed.TextBox2.Text = comment
-                   ed.CheckBox1.Checked = use
-                   ClickOn(ed.Button1)
-               End Sub
-    End Function
-
     ''' <summary>Answers a file dialog with the given path, as a user types it and confirms.</summary>
     Private Shared Function ChooseFile(ByVal fname As String) As Action(Of Form)
         Return Sub(f As Form) AnswerFileDialog(f, fname)

@@ -17,12 +17,7 @@ Public Class SettingsTests
             frm.DateTimePicker16.Value = Today.AddHours(3).AddMinutes(45)
             frm.TextBox24.Text = "http://127.0.0.1/support/"
             Assert.True(frm.Button9.Enabled)
-            WithDialogs(Sub() ClickOn(frm.Button19), Sub(f As Form)
-                                                          Dim ed As FrmEditIp = CType(f, FrmEditIp)
-                                                          ed.TextBox1.Text = "192.168.0.1"
-                                                          ed.TextBox2.Text = "社内"
-                                                          ClickOn(ed.Button1)
-                                                      End Sub)
+            WithDialogs(Sub() ClickOn(frm.Button19), EditIp("192.168.0.1", "社内", True))
             WithDialogs(Sub() ClickOn(frm.Button28), FillAccount("web1", host:="127.0.0.1:2121", user:="u", pass:="p", folder:="logs", save_folder:=dir, log_type:=1))
 
             ClickOn(frm.Button9)
