@@ -288,6 +288,9 @@ Partial Public Class Form1
     End Sub
 
     Private Sub Form1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        ' Mono raises Load again each time it recreates the window (Visible, ShowInTaskbar); the
+        ' work below is done once, as on Windows.
+        If frm_message IsNot Nothing Then Exit Sub
 
         enable_save_button = False
 

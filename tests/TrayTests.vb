@@ -42,6 +42,29 @@ Public Class TrayTests
     End Sub
 
     <Fact>
+    Public Sub A_restore_from_the_tray_keeps_the_message_log_and_unsaved_edits()
+        Dim dir As String = NewFolder()
+        Dim frm As Form1 = StartMain(dir)
+        Try
+            WithDialogs(Sub() ClickOn(frm.Button28), FillAccount("nohost", save_folder:=dir))
+            frm.DateTimePicker16.Value = Now
+            CallPrivate(frm, "Timer1_Tick", frm.Timer1, EventArgs.Empty)
+            Dim log As String = frm.frm_message.get_message()
+            frm.TextBox18.Text = "unsaved"
+
+            ClickOn(frm.最小化ToolStripMenuItem)
+            CallPrivate(frm.NotifyIcon1, "OnMouseDoubleClick", New MouseEventArgs(MouseButtons.Left, 2, 0, 0, 0))
+            Application.DoEvents()
+            AssertShown(frm)
+            Assert.Equal(log, frm.frm_message.get_message())
+            Assert.Equal("unsaved", frm.TextBox18.Text)
+            Assert.True(frm.Button9.Enabled)
+        Finally
+            Quit(frm)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub Start_minimized_saved_on_starts_hidden_in_the_tray()
         Dim dir As String = NewFolder()
         Dim frm As Form1 = StartMain(dir)
