@@ -196,7 +196,9 @@ Partial Public Class Form1
         company_temp = CompanyList(account_index)
 
         'load_flagが立っているか？
-        If company_temp.load_flag = True Then
+        ' Mono raises no check event of its own when the list's window is created or recreated,
+        ' so there every check event is the user's.
+        If company_temp.load_flag = True OrElse Type.GetType("Mono.Runtime") IsNot Nothing Then
             Dim ListView_flag As Boolean        'チェックボックスの状態
             Dim Visible_flag As Boolean
 
@@ -245,7 +247,9 @@ Partial Public Class Form1
         account_temp = DeleteIpList(edit_Index)
 
         'load_flagが立っているか？
-        If account_temp.load_flag = True Then
+        ' Mono raises no check event of its own when the list's window is created or recreated,
+        ' so there every check event is the user's.
+        If account_temp.load_flag = True OrElse Type.GetType("Mono.Runtime") IsNot Nothing Then
             Dim ListView_flag As Boolean        'チェックボックスの状態
             Dim Visible_flag As Boolean
 

@@ -77,3 +77,33 @@ Public Class SettingsTests
         End Try
     End Sub
 End Class
+
+Public Class CheckTests
+    <Fact>
+    Public Sub The_first_tick_on_a_loaded_row_enables_save_and_is_stored()
+        Dim dir As String = NewFolder()
+        Dim frm As Form1 = StartMain(dir)
+        Try
+            WithDialogs(Sub() ClickOn(frm.Button28), FillAccount("on", save_folder:=dir))
+            WithDialogs(Sub() ClickOn(frm.Button28), FillAccount("off", save_folder:=dir))
+            frm.ListView2.Items(1).Checked = False
+            WithDialogs(Sub() ClickOn(frm.Button19), EditIp("10.0.0.1", "", False))
+            ClickOn(frm.Button9)
+        Finally
+            Quit(frm)
+        End Try
+
+        frm = StartMain(dir)
+        Try
+            frm.TabControl1.SelectedTab = frm.TabPage7
+            frm.ListView2.Items(1).Checked = True
+            Assert.True(frm.Button9.Enabled)
+            Assert.True(CompanyList(1).use_flag)
+            frm.TabControl1.SelectedTab = frm.TabPage6
+            frm.ListView1.Items(0).Checked = True
+            Assert.True(DeleteIpList(0).use_flag)
+        Finally
+            Quit(frm)
+        End Try
+    End Sub
+End Class
