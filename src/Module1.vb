@@ -117,6 +117,7 @@ Module Module1
         If UBound(Process.GetProcessesByName(Process.GetCurrentProcess().ProcessName)) > 0 Then
             Exit Sub
         End If
+        If Type.GetType("Mono.Runtime") IsNot Nothing AndAlso mono_copy_running() Then Exit Sub
         Dim mainForm As Form1
         Dim splash As New FrmSplash()
         splash.StartPosition = FormStartPosition.CenterScreen
@@ -127,6 +128,25 @@ Module Module1
         mainForm = New Form1()
         Application.Run(mainForm)
     End Sub
+
+    ''' <summary>
+    ''' Under Mono every other Mono program, copies of this one included, is listed under the
+    ''' runtime's name (mono-sgen), so a copy is one of those whose command line runs a program of
+    ''' this one's name.
+    ''' </summary>
+    Private Function mono_copy_running() As Boolean
+        Dim current As Process = Process.GetCurrentProcess()
+        For Each p As Process In Process.GetProcessesByName(Path.GetFileNameWithoutExtension(current.MainModule.FileName))
+            Try
+                Dim args() As String = File.ReadAllText("/proc/" & p.Id & "/cmdline").Split(ChrW(0))
+                Dim program As String = Array.Find(args.Skip(1).ToArray(), Function(a) Not a.StartsWith("-"))
+                If program IsNot Nothing AndAlso Path.GetFileNameWithoutExtension(program) = current.ProcessName Then Return True
+            Catch ex As IOException
+                ' The process has ended since it was listed.
+            End Try
+        Next
+        Return False
+    End Function
 
     ''' <summary>
     ''' Returns True on success. On failure it returns False and puts the exception text in message,
