@@ -139,7 +139,7 @@ Module Module1
         For Each p As Process In Process.GetProcessesByName(Path.GetFileNameWithoutExtension(current.MainModule.FileName))
             Try
                 Dim args() As String = File.ReadAllText("/proc/" & p.Id & "/cmdline").Split(ChrW(0))
-                Dim program As String = Array.Find(args.Skip(1).ToArray(), Function(a) Not a.StartsWith("-"))
+                Dim program As String = args.Skip(1).FirstOrDefault(Function(a) Not a.StartsWith("-"))
                 If program IsNot Nothing AndAlso Path.GetFileNameWithoutExtension(program) = current.ProcessName Then Return True
             Catch ex As IOException
                 ' The process has ended since it was listed.
