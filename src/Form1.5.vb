@@ -556,11 +556,11 @@ Partial Public Class Form1
     ''' <remarks></remarks>
     Public Function delete_line(ByVal in_fname As String, ByVal out_fname As String, ByVal ip() As String, Optional ByVal delete_flag As Boolean = True) As Integer
 
-        ' Both the reader and the writer use ASCII. Any byte above 127 in a log line is read and
-        ' written back as '?'.
-        Dim sr As System.IO.StreamReader = New System.IO.StreamReader(in_fname, System.Text.Encoding.ASCII)
+        ' Both the reader and the writer use Latin-1 (one character per byte, no byte order mark
+        ' taken), so every byte of a kept log line is written back unchanged.
+        Dim sr As System.IO.StreamReader = New System.IO.StreamReader(in_fname, System.Text.Encoding.GetEncoding(28591), False)
         '書き込み用のファイル
-        Dim sw As System.IO.StreamWriter = New System.IO.StreamWriter(out_fname, False, System.Text.Encoding.ASCII)
+        Dim sw As System.IO.StreamWriter = New System.IO.StreamWriter(out_fname, False, System.Text.Encoding.GetEncoding(28591))
 
 
         Dim row_count As Integer

@@ -53,9 +53,10 @@ Public Class IpListTests
     Public Sub Apply_to_saved_logs_drops_only_lines_of_checked_entries()
         Dim dir As String = NewFolder()
         Dim save As String = Directory.CreateDirectory(Path.Combine(dir, "save")).FullName
-        Dim lines() As String = {"10.0.0.1 - - GET /a", "10.0.0.2 - - GET /b", "10.0.0.3 - - GET /c"}
+        ' A kept line with UTF-8 bytes in it comes back byte for byte.
+        Dim lines() As String = {"10.0.0.1 - - GET /a", "10.0.0.2 - - GET /b", "10.0.0.3 - - GET /検索 ""Café"""}
         Using gz As New GZipStream(File.Create(Path.Combine(save, "access_20261215.log.gz")), CompressionMode.Compress)
-            Dim data() As Byte = Text.Encoding.ASCII.GetBytes(String.Join(vbLf, lines) & vbLf)
+            Dim data() As Byte = Text.Encoding.UTF8.GetBytes(String.Join(vbLf, lines) & vbLf)
             gz.Write(data, 0, data.Length)
         End Using
         File.WriteAllLines(Path.Combine(save, "access_log.20261215"), lines)
@@ -67,7 +68,7 @@ Public Class IpListTests
             WithDialogs(Sub() ClickOn(frm.Button19), EditIp("10.0.0.2", "", False))
 
             ClickOn(frm.Button25)
-            Dim kept() As String = {"10.0.0.2 - - GET /b", "10.0.0.3 - - GET /c"}
+            Dim kept() As String = {lines(1), lines(2)}
             Assert.Equal(kept, File.ReadAllLines(Path.Combine(save, "access_20261215.log")))
             Assert.Equal(kept, File.ReadAllLines(Path.Combine(save, "access_log.20261215.log")))
             Assert.True(File.Exists(Path.Combine(save, "access_20261215.log.gz")))
