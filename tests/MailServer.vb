@@ -6,7 +6,8 @@ Imports System.Threading
 ''' <summary>
 ''' Test helper: a small mail server on 127.0.0.1, POP3 on port 110 and SMTP on any other. Given a
 ''' user it checks POP3 USER/PASS or SMTP AUTH PLAIN/LOGIN, and SMTP then wants AUTH before MAIL;
-''' RCPT to an address with "reject" in it gets 550. Mails keeps each mail taken; Events gets "port
+''' MAIL and RCPT want the address in angle brackets; RCPT to an address with "reject" in it gets 550
+''' and a mail whose data holds "reject" gets 554. Mails keeps each mail taken; Events gets "port
 ''' VERB" per command ("port PASS ok", "port AUTH LOGIN fail" for logins) and may be shared by
 ''' servers to show their order. Dispose stops it and frees the port.
 ''' </summary>
@@ -90,6 +91,8 @@ Public Class MailServer
             ElseIf verb = "HELO" OrElse verb = "NOOP" OrElse verb = "RSET" Then
                 If verb = "RSET" Then m = Nothing
                 w.WriteLine("250 OK")
+            ElseIf (verb = "MAIL" OrElse verb = "RCPT") AndAlso Not Regex.IsMatch(line, ":<[^<>]*>") Then
+                w.WriteLine("501 5.5.4 syntax error in address")
             ElseIf verb = "MAIL" Then
                 If authed Then m = New Mail : w.WriteLine("250 OK") Else w.WriteLine("530 authentication required")
             ElseIf verb = "RCPT" AndAlso m IsNot Nothing Then
@@ -101,8 +104,8 @@ Public Class MailServer
                     m.Data &= If(d.StartsWith("."), d.Substring(1), d) & vbCrLf
                     d = r.ReadLine()
                 Loop
-                Mails.Add(m) : m = Nothing
-                w.WriteLine("250 OK queued")
+                If m.Data.Contains("reject") Then w.WriteLine("554 5.6.0 message refused") Else Mails.Add(m) : w.WriteLine("250 OK queued")
+                m = Nothing
             ElseIf verb = "QUIT" Then
                 w.WriteLine("221 bye") : Return
             Else

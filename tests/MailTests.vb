@@ -147,6 +147,18 @@ Public Class MailTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub Smtp_send_gives_addresses_in_brackets_and_fails_when_the_mail_is_refused()
+        Dim s As New Valritia.Mail.Smtp With {.SmtpServer = "127.0.0.1"}
+        Dim m As New Valritia.Mail.SmtpMailMessage With {.From = "from@example.com", .To = "a@example.com", .Subject = "件名", .Body = "本文"}
+        Assert.True(s.connect() AndAlso s.Send(m), s.message)
+        Assert.Equal("a@example.com", Assert.Single(smtp.Mails).Recipients(0))
+        m.Body = "reject"
+        Assert.False(s.connect() AndAlso s.Send(m))
+        Assert.StartsWith("554", s.message)
+        s.disconnect()
+    End Sub
+
     <Theory>
     <InlineData(1, "", "", "(o)接続は成功しました", "25 QUIT")>
     <InlineData(2, "", "", "(o)接続は成功しました", "110 USER,110 PASS ok,110 QUIT,25 QUIT")>

@@ -276,7 +276,7 @@ Namespace Valritia.Mail
                 End If
 
                 '送信元メールアドレス指定
-                SendData("MAIL FROM:" & mail.From & vbCrLf)
+                SendData("MAIL FROM:<" & mail.From & ">" & vbCrLf)
                 Call ReceiveData()
 
                 If Not _recMsg.StartsWith("250") Then
@@ -285,7 +285,7 @@ Namespace Valritia.Mail
                 End If
 
                 '宛先指定
-                SendData("RCPT TO:" & mail.To & vbCrLf)
+                SendData("RCPT TO:<" & mail.To & ">" & vbCrLf)
                 Call ReceiveData()
 
                 If Not _recMsg.StartsWith("250") Then
@@ -307,7 +307,7 @@ Namespace Valritia.Mail
                 msg &= "To: " & mail.To & vbCrLf
 
                 'Subject
-                msg &= "Subject: =?ISO-2022-JP?B?" & GetBase64String(mail.Subject) & "?=" & vbCrLf
+                msg &= "Subject: =?ISO-2022-JP?B?" & GetBase64String(If(mail.Subject, "")) & "?=" & vbCrLf
                 'MIMEバージョン
                 msg &= "MIME-Version: 1.0" & vbCrLf
                 'エンコーディング方式
@@ -324,6 +324,10 @@ Namespace Valritia.Mail
                 'メール本文送信
                 SendData(msg)
                 Call ReceiveData()
+                If Not _recMsg.StartsWith("250") Then
+                    Me._message = _recMsg
+                    Return False
+                End If
 
                 SendData("QUIT" & vbCrLf)
                 Call ReceiveData()
