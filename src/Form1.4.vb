@@ -352,7 +352,8 @@ Partial Public Class Form1
                 sc.Credentials = auth
 
             End If
-            sc.EnableSsl = False
+            ' SMTP AUTH sends the credentials only after STARTTLS.
+            sc.EnableSsl = Me.RadioButton3.Checked
             sc.Timeout = 10000
             sc.Send(msg)
         Catch ex As Exception

@@ -1,11 +1,15 @@
 Imports System.Net
+Imports System.Net.Security
 Imports System.Net.Sockets
+Imports System.Security.Cryptography.X509Certificates
 Imports System.Text.RegularExpressions
 Imports System.Threading
 
 ''' <summary>
 ''' Test helper: a small mail server on 127.0.0.1, POP3 on port 110 and SMTP on any other. Given a
-''' user it checks POP3 USER/PASS or SMTP AUTH PLAIN/LOGIN, and SMTP then wants AUTH before MAIL;
+''' user it checks POP3 USER/PASS or SMTP AUTH PLAIN/LOGIN, and SMTP then wants AUTH before MAIL and
+''' STARTTLS before AUTH, with a certificate for 127.0.0.1 that openssl makes once and that Mono's
+''' user store trusts while such a server runs;
 ''' MAIL and RCPT want the address in angle brackets; RCPT to an address with "reject" in it gets 550
 ''' and a mail whose data holds "reject" gets 554. Mails keeps each mail taken; Events gets "port
 ''' VERB" per command ("port PASS ok", "port AUTH LOGIN fail" for logins) and may be shared by
@@ -21,9 +25,28 @@ Public Class MailServer
     Public ReadOnly Mails As New List(Of Mail), Events As List(Of String)
     Private ReadOnly port As Integer, user As String, pass As String, listener As TcpListener, worker As Thread
     Private client As TcpClient
+    Private Shared cert As X509Certificate2, certDir As String, trusted As String
+
+    Private Shared Function OpenSsl(ByVal args As String) As String
+        Dim p As Process = Process.Start(New ProcessStartInfo("openssl", args) With {.WorkingDirectory = certDir, .UseShellExecute = False, .RedirectStandardOutput = True})
+        Dim out As String = p.StandardOutput.ReadToEnd()
+        p.WaitForExit()
+        Return out.Trim()
+    End Function
 
     Public Sub New(ByVal port As Integer, Optional ByVal user As String = Nothing, Optional ByVal pass As String = Nothing, Optional ByVal events As List(Of String) = Nothing)
         Me.port = port : Me.user = user : Me.pass = pass : Me.Events = If(events, New List(Of String))
+        If user IsNot Nothing AndAlso port <> 110 Then
+            If cert Is Nothing Then
+                certDir = NewFolder()
+                OpenSsl("req -x509 -newkey rsa:2048 -nodes -keyout k.pem -out c.pem -subj /CN=127.0.0.1 -addext subjectAltName=IP:127.0.0.1 -days 1")
+                OpenSsl("pkcs12 -export -inkey k.pem -in c.pem -out c.pfx -passout pass: -certpbe PBE-SHA1-3DES -keypbe PBE-SHA1-3DES -macalg sha1")
+                cert = New X509Certificate2(Path.Combine(certDir, "c.pfx"), "")
+                trusted = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), ".mono", "new-certs", "Trust", OpenSsl("x509 -hash -noout -in c.pem") & ".0")
+            End If
+            Directory.CreateDirectory(Path.GetDirectoryName(trusted))
+            File.Copy(Path.Combine(certDir, "c.pem"), trusted, True)
+        End If
         listener = New TcpListener(IPAddress.Loopback, port)
         listener.Server.SetSocketOption(SocketOptionLevel.Socket, SocketOptionName.ReuseAddress, True)
         listener.Start()
@@ -76,18 +99,26 @@ Public Class MailServer
 
     Private Sub Smtp(ByVal r As StreamReader, ByVal w As StreamWriter)
         w.WriteLine("220 localhost ESMTP")
-        Dim m As Mail = Nothing, authed As Boolean = user Is Nothing, line As String = r.ReadLine()
+        Dim m As Mail = Nothing, authed As Boolean = user Is Nothing, secure As Boolean = authed, line As String = r.ReadLine()
         Do While line IsNot Nothing
             Dim a() As String = line.Split(" "c), verb As String = a(0).ToUpperInvariant(), mech As String = If(a.Length > 1, a(1).ToUpperInvariant(), "")
             If verb <> "AUTH" Then Note(verb)
-            If verb = "AUTH" AndAlso (mech = "PLAIN" OrElse mech = "LOGIN") Then
+            If verb = "AUTH" AndAlso Not secure Then
+                Note("AUTH " & mech & " fail") : w.WriteLine("538 5.7.11 encryption required")
+            ElseIf verb = "STARTTLS" AndAlso Not secure Then
+                w.WriteLine("220 ready")
+                Dim ssl As New SslStream(client.GetStream())
+                ssl.AuthenticateAsServer(cert)
+                r = New StreamReader(ssl, Text.Encoding.ASCII) : w = New StreamWriter(ssl, Text.Encoding.ASCII) With {.AutoFlush = True, .NewLine = vbCrLf}
+                secure = True
+            ElseIf verb = "AUTH" AndAlso (mech = "PLAIN" OrElse mech = "LOGIN") Then
                 Dim u As String = If(a.Length > 2, Text.Encoding.UTF8.GetString(Convert.FromBase64String(a(2))), If(mech = "PLAIN", Ask(r, w, ""), Ask(r, w, "VXNlcm5hbWU6")))
                 If mech = "LOGIN" Then u = vbNullChar & u & vbNullChar & Ask(r, w, "UGFzc3dvcmQ6")
                 authed = u.Substring(u.IndexOf(vbNullChar) + 1) = user & vbNullChar & pass
                 Note("AUTH " & mech & If(authed, " ok", " fail"))
                 w.WriteLine(If(authed, "235 2.7.0 accepted", "535 5.7.8 bad credentials"))
             ElseIf verb = "EHLO" Then
-                w.WriteLine("250-localhost" & vbCrLf & "250-AUTH PLAIN LOGIN" & vbCrLf & "250 HELP")
+                w.WriteLine("250-localhost" & vbCrLf & If(secure, "", "250-STARTTLS" & vbCrLf) & "250-AUTH PLAIN LOGIN" & vbCrLf & "250 HELP")
             ElseIf verb = "HELO" OrElse verb = "NOOP" OrElse verb = "RSET" Then
                 If verb = "RSET" Then m = Nothing
                 w.WriteLine("250 OK")
@@ -127,6 +158,7 @@ Public Class MailServer
 
     Public Sub Dispose() Implements IDisposable.Dispose
         listener.Stop()
+        If user IsNot Nothing AndAlso port <> 110 Then File.Delete(trusted)
         If client IsNot Nothing Then client.Close()
         worker.Join(5000)
     End Sub

@@ -162,10 +162,10 @@ Public Class MailTests
     <Theory>
     <InlineData(1, "", "", "(o)接続は成功しました", "25 QUIT")>
     <InlineData(2, "", "", "(o)接続は成功しました", "110 USER,110 PASS ok,110 QUIT,25 QUIT")>
-    <InlineData(3, "", "", "(o)接続は成功しました", "587 EHLO,587 AUTH PLAIN ok")>
+    <InlineData(3, "", "", "(o)接続は成功しました", "587 EHLO,587 STARTTLS,587 EHLO,587 AUTH PLAIN ok")>
     <InlineData(1, "TextBox20", "127.0.0.2", "(x)接続は失敗しました" & vbCrLf & "SMTPサーバに接続できませんでした" & vbCrLf & "(25番ポート", "")>
     <InlineData(2, "TextBox21", "wrong", "(x)接続は失敗しました" & vbCrLf & "ユーザ認証に失敗しました", "110 USER,110 PASS fail,110 QUIT")>
-    <InlineData(3, "TextBox21", "wrong", "(x)接続は失敗しました", "587 EHLO,587 AUTH PLAIN fail")>
+    <InlineData(3, "TextBox21", "wrong", "(x)接続は失敗しました", "587 EHLO,587 STARTTLS,587 EHLO,587 AUTH PLAIN fail")>
     <InlineData(3, "TextBox21", "", "(x)接続は失敗しました" & vbCrLf & "ユーザ名とパスワードを指定してください", "")>
     Public Sub Connection_test_says_whether_the_server_takes_us(ByVal method As Integer, ByVal field As String, ByVal value As String, ByVal said As String, ByVal trail As String)
         Dim frm As Form1 = Mailer(method, field, value)

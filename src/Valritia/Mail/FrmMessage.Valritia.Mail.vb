@@ -161,7 +161,7 @@ Namespace Valritia.Mail
         End Property
 
         Private _soc As TcpClient = Nothing
-        Private _stream As NetworkStream
+        Private _stream As System.IO.Stream
         Private _recMsg As String
         Private boundary As String
 
@@ -244,6 +244,22 @@ Namespace Valritia.Mail
 
                 '認証の時
                 If AuthMethod <> SmtpAuthMethod.None Then
+                    ' Credentials go only over TLS: STARTTLS, then EHLO again on the secured stream.
+                    SendData("STARTTLS" & vbCrLf)
+                    Call ReceiveData()
+                    If Not _recMsg.StartsWith("220") Then
+                        Me._message = _recMsg
+                        Return False
+                    End If
+                    Dim ssl As New System.Net.Security.SslStream(_stream)
+                    ssl.AuthenticateAsClient(SmtpServer)
+                    _stream = ssl
+                    SendData("EHLO " & clientHostname & vbCrLf)
+                    Call ReceiveData()
+                    If Not _recMsg.StartsWith("250") Then
+                        Me._message = _recMsg
+                        Return False
+                    End If
                     If Authenticate() Then
 
                         Me._authResult = True
