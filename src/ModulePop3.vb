@@ -101,8 +101,8 @@ Module ModulePop3
         Dim sendBytes As Byte() = enc.GetBytes(msg)
         'データを送信する
         stream.Write(sendBytes, 0, sendBytes.Length)
-        'デバッグ用にコンソールに出力する
-        System.Console.Write("C: " + msg)
+        'デバッグ用にコンソールに出力する（パスワードは伏せる）
+        System.Console.Write("C: " + If(msg.StartsWith("PASS "), "PASS ****" + vbCrLf, msg))
     End Sub
     Private Sub SendData(ByVal stream As NetworkStream, ByVal msg As String)
         '文字コードはAscii

@@ -388,15 +388,15 @@ Namespace Valritia.Mail
         End Sub
 
         ''' <summary>
-        ''' サーバーへデータ送信
+        ''' サーバーへデータ送信。shownがあればコンソールにはstrの代わりにそれを出す
         ''' </summary>
-        Private Sub SendData(ByVal str As String)
+        Private Sub SendData(ByVal str As String, Optional ByVal shown As String = Nothing)
             Dim enc As Encoding = Encoding.GetEncoding(50220)
 
             Dim sendBytes As Byte() = enc.GetBytes(str)
             _stream.Write(sendBytes, 0, sendBytes.Length)
 
-            Console.Write("C: " & str)
+            Console.Write("C: " & If(shown, str))
         End Sub
 
         ''' <summary>
@@ -440,7 +440,7 @@ Namespace Valritia.Mail
                 'ユーザー名とパスワードをBASE64に変換して送信
                 Dim str As String = AuthUserName & Chr(0) & _
                     AuthUserName & Chr(0) & AuthPassword
-                SendData(GetBase64String(str) & vbCrLf)
+                SendData(GetBase64String(str) & vbCrLf, "****" & vbCrLf)
                 Call ReceiveData()
 
                 If Not _recMsg.StartsWith("235") Then
@@ -472,7 +472,7 @@ Namespace Valritia.Mail
                 End If
 
                 'パスワードをBASE64に変換して送信
-                SendData(GetBase64String(AuthPassword) & vbCrLf)
+                SendData(GetBase64String(AuthPassword) & vbCrLf, "****" & vbCrLf)
                 Call ReceiveData()
 
                 If Not _recMsg.StartsWith("235") Then
