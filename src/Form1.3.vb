@@ -124,7 +124,7 @@ Partial Public Class Form1
             VersionCheckDate = Now
         Else
             Try
-                DateTime.TryParse(ver_check_date_str, VersionCheckDate)
+                If Not DateTime.TryParse(ver_check_date_str, VersionCheckDate) Then VersionCheckDate = Now
             Catch ex As Exception
                 VersionCheckDate = Now
             End Try

@@ -287,7 +287,7 @@ Partial Public Class Form1
         bError = False
         e_msg = ""
         app_name = ApplicationName
-        app_name.Replace("""", "")
+        app_name = app_name.Replace("""", "")
         Try
             msg.From = New System.Net.Mail.MailAddress(e_from, EncodeMailHeader(app_name, enc_jis))
             msg.To.Add(New System.Net.Mail.MailAddress(e_to, EncodeMailHeader("", enc_jis)))
@@ -334,6 +334,7 @@ Partial Public Class Form1
             Dim err_msg As String = ""
             If Not connect_pop3_server(110, TextBox23.Text, TextBox22.Text, TextBox21.Text, err_msg) Then
                 message = "(x)" & err_msg
+                msg.Dispose()
                 Return False
             End If
         End If

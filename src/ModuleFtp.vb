@@ -33,11 +33,12 @@ Module ModuleFtp
         downloadRequest.UseBinary = True
 
         Dim ftpResponse As FtpWebResponse = Nothing
+        Dim writeStream As FileStream = Nothing
         Try
             ftpResponse = DirectCast(downloadRequest.GetResponse(), FtpWebResponse)
             Dim responseStream As Stream = ftpResponse.GetResponseStream()
             ' FileMode.Create overwrites any existing file at downFile.
-            Dim writeStream As FileStream = _
+            writeStream = _
                  New FileStream(downFile, FileMode.Create, FileAccess.Write)
             Dim readBytes As Byte() = New Byte(1023) {}
 
@@ -56,6 +57,7 @@ Module ModuleFtp
             DownloadFtp = ex.Message
 
         Finally
+            If writeStream IsNot Nothing Then writeStream.Close()
             If ftpResponse IsNot Nothing Then ftpResponse.Close()
 
         End Try

@@ -66,8 +66,12 @@ Module lib_common
         Dim fs As New System.IO.FileStream(fname, _
                     System.IO.FileMode.Open, _
                     System.IO.FileAccess.Read)
-        img = Image.FromStream(fs)
-        fs.Close()
+        Try
+            ' A copy needs no open stream once it is made.
+            img = New Bitmap(Image.FromStream(fs))
+        Finally
+            fs.Close()
+        End Try
         Return img
     End Function
 
