@@ -67,8 +67,10 @@ Module lib_common
                     System.IO.FileMode.Open, _
                     System.IO.FileAccess.Read)
         Try
-            ' A copy needs no open stream once it is made.
-            img = New Bitmap(Image.FromStream(fs))
+            ' A copy needs no open stream once it is made; the decoded source is freed at once.
+            Using src As Image = Image.FromStream(fs)
+                img = New Bitmap(src)
+            End Using
         Finally
             fs.Close()
         End Try

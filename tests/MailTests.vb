@@ -168,18 +168,18 @@ Public Class MailTests
     <InlineData(3, "TextBox21", "wrong", "(x)接続は失敗しました", "587 EHLO,587 STARTTLS,587 EHLO,587 AUTH PLAIN fail")>
     <InlineData(3, "TextBox21", "", "(x)接続は失敗しました" & vbCrLf & "ユーザ名とパスワードを指定してください", "")>
     Public Sub Connection_test_says_whether_the_server_takes_us(ByVal method As Integer, ByVal field As String, ByVal value As String, ByVal said As String, ByVal trail As String)
-        Dim frm As Form1 = Mailer(method, field, value), console As New StringWriter, out As TextWriter = System.Console.Out
+        Dim frm As Form1 = Mailer(method, field, value), trace As New StringWriter, out As TextWriter = Console.Out
         Try
-            System.Console.SetOut(console)
+            Console.SetOut(trace)
             Dim box As List(Of String) = WithDialogs(Sub() ClickOn(frm.Button17), Reply(DialogResult.OK))
             Assert.StartsWith(said, Assert.Single(box))
             Assert.Equal(trail, String.Join(",", events))
             Assert.True(frm.Button17.Enabled)
             ' The password shows in the console neither as typed nor as AUTH PLAIN sends it.
-            Assert.DoesNotContain("secret", console.ToString())
-            Assert.DoesNotContain(Convert.ToBase64String(Text.Encoding.ASCII.GetBytes("user" & vbNullChar & "user" & vbNullChar & "secret")), console.ToString())
+            Assert.DoesNotContain("secret", trace.ToString())
+            Assert.DoesNotContain(Convert.ToBase64String(Text.Encoding.ASCII.GetBytes("user" & vbNullChar & "user" & vbNullChar & "secret")), trace.ToString())
         Finally
-            System.Console.SetOut(out)
+            Console.SetOut(out)
             Quit(frm)
         End Try
     End Sub
