@@ -124,7 +124,7 @@ Public Class FetchTests
         Assert.Equal("saved before", File.ReadAllText(Path.Combine(save, "access_log.20260305")))
         Assert.Equal(3, Directory.GetFiles(save).Length)
         For i As Integer = 1 To 50
-            If New FileInfo(played).Length > 0 Then Exit For
+            If File.Exists(played) AndAlso New FileInfo(played).Length > 0 Then Exit For
             Threading.Thread.Sleep(100)
         Next
         Dim heard() As Byte = File.ReadAllBytes(played)
