@@ -207,8 +207,8 @@ Partial Public Class Form1
         End If
 
 
-        smtp_client.sendtimeout = 10000
-        smtp_client.readtimeout = 10000
+        smtp_client.sendtimeout = APPLICATION_DEFAULT_TIMEOUT
+        smtp_client.readtimeout = APPLICATION_DEFAULT_TIMEOUT
         If auth = True Then
             smtp_client.AuthUserName = user
             smtp_client.AuthPassword = pass

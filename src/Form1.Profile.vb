@@ -216,7 +216,7 @@ Partial Public Class Form1
                 ' 0 or a negative value becomes 1, which is FTP. Values above 2 are kept, and
                 ' check_condition reports them as having no protocol.
                 If tmp_company.connect_protocol <= 0 Then
-                    tmp_company.connect_protocol = 1
+                    tmp_company.connect_protocol = ENUM_CONNECT_PROTOCOL.ftp
                 End If
                 tmp_company.header_flag = CBool(CompanyConfig("company.header_flag" & tmp_idx & ".bool"))
                 tmp_company.header_name = CStr(CompanyConfig("company.header_name" & tmp_idx & ".str"))
@@ -362,9 +362,9 @@ Partial Public Class Form1
     Private Function check_condition(ByVal company As CompanyStruct) As String
         Dim msg As String = ""
 
-        If company.connect_protocol = 1 Then
+        If company.connect_protocol = ENUM_CONNECT_PROTOCOL.ftp Then
             msg = check_ftp_condition(company.ftp_host, company.ftp_user, company.ftp_pass, company.ftp_folder, company.save_folder)
-        ElseIf company.connect_protocol = 2 Then
+        ElseIf company.connect_protocol = ENUM_CONNECT_PROTOCOL.smb Then
             msg = check_smb_condition(company.unc_path, company.unc_user, company.unc_pass, company.save_folder)
         Else
             msg = "接続プロトコルが指定されていません"

@@ -355,7 +355,7 @@ Partial Public Class Form1
             End If
             ' SMTP AUTH sends the credentials only after STARTTLS.
             sc.EnableSsl = Me.RadioButton3.Checked
-            sc.Timeout = 10000
+            sc.Timeout = APPLICATION_DEFAULT_TIMEOUT
             sc.Send(msg)
         Catch ex As Exception
             bError = True
@@ -390,8 +390,8 @@ Partial Public Class Form1
         End If
 
         Dim NR As NETRESOURCE
-        NR.dwUsage = 2
-        NR.dwType = 1
+        NR.dwUsage = RESOURCEUSAGE_CONTAINER
+        NR.dwType = RESOURCETYPE_DISK
         NR.lpRemoteName = company.unc_path '共有フォルダーのパス
         NR.lpLocalName = ""		'ローカルのドライブ
         NR.lpProvider = Nothing
@@ -408,7 +408,7 @@ Partial Public Class Form1
                 'ネットワークパス
                 Const ERROR_SESSION_CREDENTIAL_CONFLICT As Integer = 1219 '指定されたユーザー名に対して、同じ名前で 2 つ以上の UNC 名、または別のユーザー名が既に接続されています
                 Dim ret_num As Integer
-                ret_num = WNetAddConnection2(NR, company.unc_pass, company.unc_user, 1) '接続
+                ret_num = WNetAddConnection2(NR, company.unc_pass, company.unc_user, CONNECT_UPDATE_PROFILE) '接続
                 Select Case ret_num
                     Case 0
                         'OK
@@ -523,7 +523,7 @@ Partial Public Class Form1
             Dim ret_num As Integer
             Try
                 '接続したマウントを切断する
-                ret_num = WNetCancelConnection2(company.unc_path, 1, True)
+                ret_num = WNetCancelConnection2(company.unc_path, CONNECT_UPDATE_PROFILE, True)
                 Select Case ret_num
                     Case 0
                         'OK
@@ -661,10 +661,10 @@ Partial Public Class Form1
         Dim ListFname As New List(Of String)
         log_sum = 0
         ret = False
-        If company.connect_protocol = 1 Then
+        If company.connect_protocol = ENUM_CONNECT_PROTOCOL.ftp Then
             'ftp
             ret = download_ftp(err_msg, ListFname, header, company)
-        ElseIf company.connect_protocol = 2 Then
+        ElseIf company.connect_protocol = ENUM_CONNECT_PROTOCOL.smb Then
             'UNC
             ret = download_smb(err_msg, ListFname, header, company)
         End If

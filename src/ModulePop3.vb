@@ -20,7 +20,7 @@ Module ModulePop3
         '受信したデータを蓄積するためのMemoryStreamオブジェクト
         Dim mem As New MemoryStream()
         '受信タイムアウト時間(10秒)
-        Dim timeoutMilliSeconds As Integer = 10000
+        Dim timeoutMilliSeconds As Integer = APPLICATION_DEFAULT_TIMEOUT
         '受信バッファ
         Dim resBytes As Byte() = New [Byte](bufferSize - 1) {}
         '受信したデータのサイズ

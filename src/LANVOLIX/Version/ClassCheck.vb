@@ -215,7 +215,7 @@ Namespace LANVOLIX.Version
                 Dim contents As String = ""
                 Try
                     wc = New WebClient()
-                    wc.Encoding = Encoding.GetEncoding(65001)
+                    wc.Encoding = Encoding.UTF8
                     contents = wc.DownloadString(url_ver_path)
                 Catch ex As Exception
 
