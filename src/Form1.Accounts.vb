@@ -51,7 +51,6 @@ Partial Public Class Form1
         End If
         ' A form shown with ShowDialog is not disposed when it closes, so it is released here.
         frm_edit_account.Dispose()
-        frm_edit_account = Nothing
 
         Return ret
     End Function

@@ -8,7 +8,7 @@ Partial Public Class Form1
     ''' that changes the returned array does not affect later calls.
     ''' </summary>
     Public Function get_config_keys() As String()
-        Dim array() As String = {
+        Return New String() {
             "license.key.str", "license.email.str", "common.minimum.bool", "common.get_time.str", "common.notify.bool",
             "common.subject.str", "common.from.str", "common.smtp_server.str", "common.smtp_auth.int", "common.pop_server.str",
             "common.smtp_user.str", "common.smtp_pass.str", "common.email.str", "common.clear.bool", "common.play_sound.bool",
@@ -16,7 +16,6 @@ Partial Public Class Form1
             "common.delete_log.bool", "common.delete_list.str", "common.support_url.str", "common.version_url.str", "common.version.str",
             "company.sum.int"
         }
-        Return array
     End Function
 
 

@@ -9,7 +9,6 @@ Partial Public Class Form1
     Private Sub del_ip_hostname_from_file(ByVal ListFname As List(Of String), ByVal delete_original As Boolean, Optional ByVal log_flag As Boolean = True)
 
         Dim one_fname As String
-        Dim success_flag As Boolean
 
         Dim gzflag As Boolean
         Dim org_fname As String
@@ -19,7 +18,6 @@ Partial Public Class Form1
 
         For i As Integer = 0 To ListFname.Count - 1
             one_fname = ListFname.Item(i)
-            success_flag = False
 
             'いろいろ準備
             gzflag = False
@@ -69,7 +67,6 @@ Partial Public Class Form1
             warning_message = ""
 
             Dim line_cnt As Integer
-            Dim all_cnt As Integer
 
 
             Dim sub_prefix() As String
@@ -85,8 +82,6 @@ Partial Public Class Form1
 
             'gzファイルの場合は、解凍ファイル（out_fname）の削除
             If gzflag = True Then
-                Dim delete_flag As Boolean
-                delete_flag = True
                 'gzファイルである場合はout_fnameに該当する展開中間ファイルを削除
                 If File.Exists(out_fname) = True Then
 
@@ -691,7 +686,6 @@ Partial Public Class Form1
 
         End If
         frm_ip.Dispose()
-        frm_ip = Nothing
         Return disp_frm_edit_ip
     End Function
     Private Sub Button19_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button19.Click
@@ -855,7 +849,6 @@ Partial Public Class Form1
 
         ' Read with code page 932, the same one Button24 uses when writing.
         Dim sr As System.IO.StreamReader = New System.IO.StreamReader(read_file, System.Text.Encoding.GetEncoding(932))
-        Dim max_row As Integer
         Dim row_str As String
         Dim row_datas() As String
 
@@ -916,9 +909,7 @@ Partial Public Class Form1
         '改行単位書き込み
 
         Dim sw As System.IO.StreamWriter = New System.IO.StreamWriter(wr_file, False, System.Text.Encoding.GetEncoding(932))
-        Dim max_row As Integer
         Dim row_str As String
-        Dim row_datas() As String
 
 
         For i As Integer = 0 To ListView1.Items.Count - 1
@@ -1004,8 +995,6 @@ Partial Public Class Form1
         Catch ex As Exception
 
         End Try
-
-        Exit Sub
     End Sub
 
     Private Sub Button29_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button29.Click

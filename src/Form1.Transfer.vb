@@ -565,7 +565,6 @@ Partial Public Class Form1
             Return False
         End If
         Dim ftimestamp As DateTime
-        Dim saveAs As String
         Dim fname_full As String
         Dim fsaveAsName As String
         Dim uri_full As String
@@ -600,8 +599,7 @@ Partial Public Class Form1
                         End If
                         If IO.File.Exists(fname_full) = False Then
 
-                            saveAs = fname_full
-                            err_msg = ModuleFtp.DownloadFtp(uri_full, saveAs)
+                            err_msg = ModuleFtp.DownloadFtp(uri_full, fname_full)
                             If err_msg <> "" Then
                                 'ガイル作成に失敗した
                                 'タイムスタンプの取得を中止
@@ -612,9 +610,9 @@ Partial Public Class Form1
 
                             'ファイル作成に成功した
                             '作成時刻変更する
-                            Call IO.File.SetCreationTime(saveAs, ftimestamp)
+                            Call IO.File.SetCreationTime(fname_full, ftimestamp)
                             '最終書き込み日時を変更する
-                            Call IO.File.SetLastWriteTime(saveAs, ftimestamp)
+                            Call IO.File.SetLastWriteTime(fname_full, ftimestamp)
                             Me.write_log("(o)" & fname & "をダウンロードしました")
                             ListFname.Add(fname_full)
                         Else

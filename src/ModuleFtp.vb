@@ -24,7 +24,7 @@ Module ModuleFtp
             DownloadFtp = "ftpアカウントが初期化されていません"
             Exit Function
         End If
-        downloadRequest.Credentials = DirectCast(ftpCredential, ICredentials)
+        downloadRequest.Credentials = ftpCredential
 
         ' コマンドの設定、FileDownloadを行う
         downloadRequest.Method = WebRequestMethods.Ftp.DownloadFile
@@ -77,7 +77,7 @@ Module ModuleFtp
             err_msg = "ftpアカウントが初期化されていません"
             Exit Function
         End If
-        downloadRequest.Credentials = DirectCast(ftpCredential, ICredentials)
+        downloadRequest.Credentials = ftpCredential
 
         ' コマンドの設定、タイムスタンプ取得を行う
         downloadRequest.Method = WebRequestMethods.Ftp.GetDateTimestamp
@@ -107,7 +107,7 @@ Module ModuleFtp
             ' instead returns the lines read so far, possibly none, with err_msg set.
             Return Nothing
         End If
-        downloadRequest.Credentials = DirectCast(ftpCredential, ICredentials)
+        downloadRequest.Credentials = ftpCredential
 
         ' コマンドの設定、ファイル一覧取得を行う
         downloadRequest.Method = WebRequestMethods.Ftp.ListDirectory
@@ -151,7 +151,7 @@ Module ModuleFtp
         If (ftpCredential Is Nothing) Then
             Return False
         End If
-        deleteRequest.Credentials = DirectCast(ftpCredential, ICredentials)
+        deleteRequest.Credentials = ftpCredential
 
         ' コマンドの設定、FileDeleteを行う
         deleteRequest.Method = WebRequestMethods.Ftp.DeleteFile

@@ -85,7 +85,6 @@ Module lib_common
                                     ByVal ht As Hashtable) As Boolean
         write_ini_file = False
         If ht Is Nothing Then Exit Function
-        Dim res As Integer
         Dim seps As String, str As String
         Dim main_key As String
         Dim sub_key As String
@@ -113,7 +112,7 @@ Module lib_common
                         Else
                             v = ht(str)
                         End If
-                        res = WritePrivateProfileString(main_key, sub_key, v, fname)
+                        WritePrivateProfileString(main_key, sub_key, v, fname)
                     Catch ex As Exception
 
                     End Try
@@ -164,7 +163,6 @@ Module lib_common
         If Not System.IO.File.Exists(fname) Then
             Return False
         End If
-        Dim res As Integer = 0
         Dim sb As New System.Text.StringBuilder()
         ' Values longer than this buffer come back truncated.
         sb.Capacity = 65536
@@ -185,7 +183,7 @@ Module lib_common
                 ElseIf typ = "str" Then
                     Dim def As String = ""
                     If ht.Contains(str) Then def = ht.Item(str)
-                    res = GetPrivateProfileString(main_key, sub_key, _
+                    GetPrivateProfileString(main_key, sub_key, _
                                         def, sb, sb.Capacity, fname)
                     v = sb.ToString()
                 ElseIf typ = "bool" Then

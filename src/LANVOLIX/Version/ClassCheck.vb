@@ -41,7 +41,6 @@ Namespace LANVOLIX.Version
         ''' <remarks></remarks>
         Public Property check_fname() As String()
             Set(ByVal value As String())
-                Me._check_fname = Nothing
                 Me._check_fname = value
             End Set
             Get
