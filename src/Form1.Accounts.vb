@@ -237,31 +237,31 @@ Partial Public Class Form1
             Exit Sub
         End If
 
-        'データからアカウントを取得
-        Dim edit_Index As Integer = 0
-        Dim account_temp As New DeleteStruct
-        edit_Index = e.Item.Index
+        'データからIP/ホストを取得
+        Dim ip_index As Integer = 0
+        Dim del_ip As New DeleteStruct
+        ip_index = e.Item.Index
         ' The row index is used directly as the DeleteIpList index, so the list and the array must
         ' stay in the same order.
-        account_temp = DeleteIpList(edit_Index)
+        del_ip = DeleteIpList(ip_index)
 
         'load_flagが立っているか？
         ' Mono raises no check event of its own when the list's window is created or recreated,
         ' so there every check event is the user's.
-        If account_temp.load_flag = True OrElse Type.GetType("Mono.Runtime") IsNot Nothing Then
+        If del_ip.load_flag = True OrElse Type.GetType("Mono.Runtime") IsNot Nothing Then
             Dim ListView_flag As Boolean        'チェックボックスの状態
             Dim Visible_flag As Boolean
 
             'チェックボックスの状態を取得
-            ListView_flag = ListView1.Items(edit_Index).Checked
+            ListView_flag = ListView1.Items(ip_index).Checked
 
             '表示中か？
             Visible_flag = ListView1.Visible
             '表示中にチェックが外れた時は保存ボタンをアクティブにする
             If Visible_flag = True Then     '表示中の時
-                If ListView_flag <> account_temp.use_flag Then  'チェックの状態が異なっていたら・・・
+                If ListView_flag <> del_ip.use_flag Then  'チェックの状態が異なっていたら・・・
                     '必要であれば保存ボタンをアクティブに
-                    account_temp.use_flag = Not account_temp.use_flag       '反転させておく
+                    del_ip.use_flag = Not del_ip.use_flag       '反転させておく
                     enable_save("ListView1_ItemChecked")
                 End If
             End If
@@ -270,10 +270,10 @@ Partial Public Class Form1
         'チェックの状態を保存
         'リストを複写
         'リスト内でのドラックは１アイテムずつしか移動できないので、使われているインデックスは1つといえる
-        account_temp.load_flag = True        'load中でない
+        del_ip.load_flag = True        'load中でない
         ' The entry is written back to the same slot with load_flag set, so later check events on
         ' this row count as user changes.
-        DeleteIpList(edit_Index) = account_temp
+        DeleteIpList(ip_index) = del_ip
     End Sub
 
     Private Sub メッセージを表示ToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles メッセージを表示ToolStripMenuItem.Click

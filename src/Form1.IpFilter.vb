@@ -466,14 +466,14 @@ Partial Public Class Form1
             param_hash("common.ver_check_date.str") = String.Format("{0}/{1}/{2} {3}:{4}:{5}", VersionCheckDate.Year, VersionCheckDate.Month, VersionCheckDate.Day, VersionCheckDate.Hour, VersionCheckDate.Minute, VersionCheckDate.Second)
             write_ini_file(ini_fname, param_hash)
 
-            Dim check_url As String
-            check_url = ""
+            Dim new_version As String
+            new_version = ""
 
-            check_url = check_new_version()
-            If check_url <> "" Then
+            new_version = check_new_version()
+            If new_version <> "" Then
                 Dim message As String
                 message = ""
-                message = message + "最新バージョンVersion" + check_url + "が見つかりました" + vbCrLf
+                message = message + "最新バージョンVersion" + new_version + "が見つかりました" + vbCrLf
                 message = message + "「その他」タブを開き最新バージョンをチェックしてください" + vbCrLf
                 MessageBox.Show(message, ApplicationName)
             End If
@@ -506,18 +506,18 @@ Partial Public Class Form1
         success_flag = False
         'ファイルを開く
         Dim infile As FileStream = Nothing
-        Dim gzenpus As GZipStream = Nothing
+        Dim gzip_stream As GZipStream = Nothing
         Dim outfile As FileStream = Nothing
 
         Try
             infile = New FileStream(in_fname, FileMode.Open, FileAccess.Read)
-            gzenpus = New GZipStream(infile, CompressionMode.Decompress)
+            gzip_stream = New GZipStream(infile, CompressionMode.Decompress)
             outfile = New FileStream(out_fname, FileMode.Create, FileAccess.Write)
 
             'gzipを展開しながら、ファイルに書き込む
             Dim buffer As Byte() = New Byte(1024) {}
             While True
-                Dim size As Integer = gzenpus.Read(buffer, 0, buffer.Length)
+                Dim size As Integer = gzip_stream.Read(buffer, 0, buffer.Length)
                 ' A Read result of 0 marks the end of the decompressed stream.
                 If size = 0 Then
                     'データがない時は終了
@@ -533,7 +533,7 @@ Partial Public Class Form1
         Finally
             '閉じる
             If Not outfile Is Nothing Then outfile.Close()
-            If Not gzenpus Is Nothing Then gzenpus.Close()
+            If Not gzip_stream Is Nothing Then gzip_stream.Close()
             If Not infile Is Nothing Then infile.Close()
 
         End Try

@@ -36,18 +36,18 @@ Partial Public Class Form1
             'ラジオボタン　認証状態
             Dim rb As RadioButton = sender
             Dim flag As Boolean = False
-            Dim artype As Integer = 0
+            Dim auth_type As Integer = 0
             Select Case rb.Name
                 Case "RadioButton1"
-                    flag = True : artype = 1
+                    flag = True : auth_type = 1
                 Case "RadioButton2"
-                    flag = True : artype = 2
+                    flag = True : auth_type = 2
                 Case "RadioButton3"
-                    flag = True : artype = 3
+                    flag = True : auth_type = 3
                 Case Else
                     '不明
             End Select
-            If flag = True Then Call set_auth_panel(artype)
+            If flag = True Then Call set_auth_panel(auth_type)
         ElseIf sender.GetType().Name = "TextBox" Then
             '何もしない
         End If
@@ -59,8 +59,8 @@ Partial Public Class Form1
         hash.Add("license.email.str", ApplicationLicenseEmail)
 
         hash.Add("common.minimum.bool", CheckBox5.Checked)
-        Dim dtp16 As DateTime = DateTimePicker16.Value
-        hash.Add("common.get_time.str", String.Format("{0}:{1}:00", dtp16.Hour, dtp16.Minute))
+        Dim get_time As DateTime = DateTimePicker16.Value
+        hash.Add("common.get_time.str", String.Format("{0}:{1}:00", get_time.Hour, get_time.Minute))
         hash.Add("common.notify.bool", CheckBox74.Checked)
         hash.Add("common.email.str", TextBox9.Text)
         hash.Add("common.clear.bool", CheckBox3.Checked)
@@ -73,21 +73,21 @@ Partial Public Class Form1
         Const SEPTAB_STR As String = ControlChars.Tab
         Const SEPCOMMA_STR As String = ","
         '対象IP/HOST名リスト作成
-        Dim lb1 As String = ""
+        Dim ip_list As String = ""
         If Me.ListView1.Items.Count > 0 Then
             Dim i As Integer
             For i = 0 To Me.ListView1.Items.Count - 1
-                If lb1 <> "" Then lb1 &= SEPTAB_STR
+                If ip_list <> "" Then ip_list &= SEPTAB_STR
                 If Me.ListView1.Items(i).Checked = True Then
-                    lb1 &= "1"
+                    ip_list &= "1"
                 Else
-                    lb1 &= "0"
+                    ip_list &= "0"
                 End If
-                lb1 &= SEPCOMMA_STR & Me.ListView1.Items(i).SubItems.Item(0).Text
-                lb1 &= SEPCOMMA_STR & Me.ListView1.Items(i).SubItems.Item(1).Text
+                ip_list &= SEPCOMMA_STR & Me.ListView1.Items(i).SubItems.Item(0).Text
+                ip_list &= SEPCOMMA_STR & Me.ListView1.Items(i).SubItems.Item(1).Text
             Next i
         End If
-        hash.Add("common.delete_list.str", lb1)
+        hash.Add("common.delete_list.str", ip_list)
 
         hash.Add("common.subject.str", TextBox18.Text)
         hash.Add("common.from.str", TextBox17.Text)

@@ -129,21 +129,21 @@ Namespace LANVOLIX.Version
                         Dim org_mjno As Integer = 0
                         Dim org_mnno As Integer = 0
                         ''’対象
-                        Dim cur_mjno As Integer = 0
-                        Dim cur_mnno As Integer = 0
-                        ''’現在のバージョン
-                        Dim cur_ver As String = s(2)
+                        Dim target_mjno As Integer = 0
+                        Dim target_mnno As Integer = 0
+                        ''’対象のバージョン
+                        Dim target_ver As String = s(2)
 
                         Call get_version_number(_application_version, org_mjno, org_mnno)
-                        Call get_version_number(cur_ver, cur_mjno, cur_mnno)
+                        Call get_version_number(target_ver, target_mjno, target_mnno)
                         ''’主バージョンが同じ時
-                        If org_mjno = cur_mjno Then
+                        If org_mjno = target_mjno Then
                             ''副バージョンが上がった場合trueを返す
-                            If org_mnno < cur_mnno Then
+                            If org_mnno < target_mnno Then
                                 ret = True
                             End If
                             ''’主バージョンが高い場合
-                        ElseIf org_mjno < cur_mjno Then
+                        ElseIf org_mjno < target_mjno Then
                             ''’対象バージョンはより大きい
                             ret = True
                         End If
