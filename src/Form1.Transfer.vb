@@ -8,13 +8,6 @@ Imports System.Text
 Partial Public Class Form1
     Inherits System.Windows.Forms.Form
 
-#Region "定義"
-#End Region
-
-#Region "メンバー変数"
-
-#End Region
-
 #Region "通常処理"
     Private Sub panel_ValueChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles RadioButton1.CheckedChanged, RadioButton3.CheckedChanged, RadioButton2.CheckedChanged, CheckBox7.CheckedChanged, CheckBox6.CheckedChanged, CheckBox5.CheckedChanged, CheckBox4.CheckedChanged, CheckBox74.CheckedChanged, CheckBox3.CheckedChanged, NumericUpDown1.ValueChanged, DateTimePicker16.ValueChanged, TextBox9.TextChanged, TextBox16.TextChanged, TextBox17.TextChanged, TextBox18.TextChanged, TextBox20.TextChanged, TextBox21.TextChanged, TextBox22.TextChanged, TextBox23.TextChanged, TextBox24.TextChanged, TextBox25.TextChanged
         '全体設定画面の値の変更後のイベント
@@ -489,7 +482,7 @@ Partial Public Class Form1
                                         err_msg = ex.Message
                                     End Try
                                     If err_msg <> "" Then
-                                        'ガイル作成に失敗した
+                                        'ファイル作成に失敗した
                                         Me.write_log("(x)" & fname & "のダウンロードに失敗しました(" & err_msg & ")")
                                         ret = False
                                         Exit For
@@ -601,7 +594,7 @@ Partial Public Class Form1
 
                             err_msg = ModuleFtp.DownloadFtp(uri_full, fname_full)
                             If err_msg <> "" Then
-                                'ガイル作成に失敗した
+                                'ファイル作成に失敗した
                                 'タイムスタンプの取得を中止
                                 Me.write_log("(x)" & fname & "のダウンロードに失敗しました(" & err_msg & ")")
                                 ret_flag = False
