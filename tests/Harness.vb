@@ -119,6 +119,17 @@ Module AccountEditor
                End Sub
     End Function
 
+    ''' <summary>
+    ''' Adds the account "nohost", which lacks its FTP settings, and runs the daily fetch now, so one
+    ''' account's lines reach the message log. Returns the log.
+    ''' </summary>
+    Public Function FetchWithoutHost(ByVal frm As Form1, ByVal dir As String) As String
+        WithDialogs(Sub() ClickOn(frm.Button28), FillAccount("nohost", save_folder:=dir))
+        frm.DateTimePicker16.Value = Now
+        CallPrivate(frm, "Timer1_Tick", frm.Timer1, EventArgs.Empty)
+        Return frm.frm_message.get_message()
+    End Function
+
     ''' <summary>Fills the IP/host editor and confirms it.</summary>
     Public Function EditIp(ByVal ip As String, ByVal comment As String, ByVal use As Boolean) As Action(Of Form)
         Return Sub(f As Form)

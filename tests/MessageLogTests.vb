@@ -4,10 +4,7 @@ Public Class MessageLogTests
         Dim dir As String = NewFolder()
         Dim frm As Form1 = StartMain(dir)
         Try
-            WithDialogs(Sub() ClickOn(frm.Button28), FillAccount("nohost", save_folder:=dir))
-            frm.DateTimePicker16.Value = Now
-            CallPrivate(frm, "Timer1_Tick", frm.Timer1, EventArgs.Empty)
-            Dim log As String = frm.frm_message.get_message()
+            Dim log As String = FetchWithoutHost(frm, dir)
             Assert.Contains("<<< nohostのログをダウンロードします >>>", log)
             Assert.Contains("接続条件が設定されていません：ホスト名", log)
 
